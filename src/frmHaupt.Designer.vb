@@ -25,10 +25,10 @@ Partial Class frmHaupt
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmHaupt))
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.txtMacAddress = New System.Windows.Forms.TextBox()
+        Me.txtMacAddress = New HinweisTextBox()
         Me.btnWakeUp = New System.Windows.Forms.Button()
         Me.Label2 = New System.Windows.Forms.Label()
-        Me.txtComputerName = New System.Windows.Forms.TextBox()
+        Me.txtComputerName = New HinweisTextBox()
         Me.btnSaveComputer = New System.Windows.Forms.Button()
         Me.lstComputers = New System.Windows.Forms.ListBox()
         Me.btnDeleteComputer = New System.Windows.Forms.Button()
@@ -51,7 +51,7 @@ Partial Class frmHaupt
         Me.lblStatusText = New System.Windows.Forms.ToolStripStatusLabel()
         Me.PictStartNetzwerk = New System.Windows.Forms.PictureBox()
         Me.btnNetzwerk = New System.Windows.Forms.Button()
-        Me.txtSearch = New System.Windows.Forms.TextBox()
+        Me.txtSearch = New HinweisTextBox()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.MenuStrip1.SuspendLayout()
         Me.ContextMenuStrip1.SuspendLayout()
@@ -304,6 +304,7 @@ Partial Class frmHaupt
         Me.Controls.Add(Me.txtMacAddress)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.MenuStrip1)
+        Me.Font = New System.Drawing.Font("Segoe UI", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.MainMenuStrip = Me.MenuStrip1
@@ -323,10 +324,10 @@ Partial Class frmHaupt
     End Sub
 
     Friend WithEvents Label1 As Label
-    Friend WithEvents txtMacAddress As TextBox
+    Friend WithEvents txtMacAddress As HinweisTextBox
     Friend WithEvents btnWakeUp As Button
     Friend WithEvents Label2 As Label
-    Friend WithEvents txtComputerName As TextBox
+    Friend WithEvents txtComputerName As HinweisTextBox
     Friend WithEvents btnSaveComputer As Button
     Friend WithEvents lstComputers As ListBox
     Friend WithEvents btnDeleteComputer As Button
@@ -349,6 +350,6 @@ Partial Class frmHaupt
     Friend WithEvents btnNetzwerk As Button
     Friend WithEvents mnuHilfeHTML As ToolStripMenuItem
     Friend WithEvents mnuInfoFenster As ToolStripMenuItem
-    Friend WithEvents txtSearch As TextBox
+    Friend WithEvents txtSearch As HinweisTextBox
     Friend WithEvents Label4 As Label
 End Class
