@@ -23,6 +23,16 @@ Module Helfer
         Return form
     End Function
 
+    ''' <summary>Stops the 30 s refresh, which would go on ticking after Close, and closes the form.</summary>
+    Public Sub Schliesse(form As frmHaupt)
+        Zeitgeber(form).Stop()
+        form.Close()
+    End Sub
+
+    Public Function Zeitgeber(form As frmHaupt) As System.Windows.Forms.Timer
+        Return CType(GetType(frmHaupt).GetProperty("refreshTimer", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), System.Windows.Forms.Timer)
+    End Function
+
     Public Function Datei() As String()
         Return File.ReadAllLines(ListenPfad)
     End Function

@@ -8,6 +8,6 @@ Public Class StartTests
         Assert.Equal("OFFLINE", Status(form)("buero-pc"))
         Assert.Equal("wecker-pc", form.txtComputerName.Text)
         Assert.Equal("02:00:00:77:00:02", form.txtMacAddress.Text)
-        form.Close()
+        Schliesse(form)
     End Sub
 End Class
