@@ -575,6 +575,11 @@ Public Class frmHaupt
             .FileName = htmlPfad,
             .UseShellExecute = True
         }
+            ' Mono on Linux does not hand a document to its opener itself, so xdg-open is named there.
+            If Environment.OSVersion.Platform = PlatformID.Unix Then
+                prozessInfo.Arguments = $"""{htmlPfad}"""
+                prozessInfo.FileName = "xdg-open"
+            End If
             Process.Start(prozessInfo)
         Catch ex As Exception
             MessageBox.Show("Die Hilfeseite konnte nicht geöffnet werden: " & ex.Message, "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Error)

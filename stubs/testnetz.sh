@@ -4,7 +4,8 @@
 # and "wecker" (10.77.0.2/24, MAC 02:00:00:77:00:02, the computer named wecker-pc); every other
 # address of 10.77.0.0/24 is silent. It names every address of that /24 in the program's hosts file,
 # routes the Wake-on-LAN broadcast onto the veth, starts cupsd with a CUPS-PDF queue as the default
-# printer, then runs the given command inside "pelvonix" (under xvfb-run where no DISPLAY is set).
+# printer, then runs the given command inside "pelvonix" (where no DISPLAY is set, under xvfb-run with
+# openbox as the window manager, which minimizes windows as a desktop does).
 # Nothing sent there can leave this machine. Needs root. Safe to run twice; stops at the first
 # failing step and then runs nothing.
 # Usage: stubs/testnetz.sh COMMAND [ARGS...]
@@ -48,4 +49,4 @@ lpadmin -d PDF
 if [ -n "${DISPLAY:-}" ]; then
     exec ip netns exec "$NS" "$@"
 fi
-exec ip netns exec "$NS" xvfb-run -a "$@"
+exec ip netns exec "$NS" xvfb-run -a sh -c 'openbox >/dev/null 2>&1 & sleep 1; exec "$@"' sh "$@"

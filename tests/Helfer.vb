@@ -61,22 +61,27 @@ Module Helfer
     End Sub
 
     ''' <summary>
-    ''' Runs the action, which opens a modal message box, and answers that box; returns its caption.
+    ''' Runs the action, which opens a modal window of the given type, hands that window to antworte
+    ''' (which closes it) and returns it; Nothing where no such window opened.
     ''' </summary>
-    Public Function Box(aktion As Action, Optional antwort As DialogResult = DialogResult.OK) As String
-        Dim titel As String = Nothing
+    Public Function Modal(aktion As Action, typName As String, antworte As Action(Of Form)) As Form
+        Dim gefunden As Form = Nothing
         Dim uhr As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler uhr.Tick, Sub()
-                                 Dim fenster = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
-                                 If fenster IsNot Nothing Then
+                                 gefunden = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = typName AndAlso f.Visible)
+                                 If gefunden IsNot Nothing Then
                                      uhr.Stop()
-                                     titel = fenster.Text
-                                     fenster.DialogResult = antwort
+                                     antworte(gefunden)
                                  End If
                              End Sub
         uhr.Start()
         aktion()
         uhr.Stop()
-        Return titel
+        Return gefunden
+    End Function
+
+    ''' <summary>Runs the action, answers the message box it opens and returns its caption.</summary>
+    Public Function Box(aktion As Action, Optional antwort As DialogResult = DialogResult.OK) As String
+        Return Modal(aktion, "MessageBoxForm", Sub(f) f.DialogResult = antwort)?.Text
     End Function
 End Module
