@@ -817,7 +817,7 @@ Public Class frmHaupt
                        MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.Yes Then
             ' Disabled so that a second scan can't start while one is running.
             btnNetzwerk.Enabled = False
-            lblStatusText.Text = "Staus: Manueller Scan läuft..."
+            lblStatusText.Text = "Status: Manueller Scan läuft..."
             lblStatusText.ForeColor = Color.Blue
 
             Await ScanNetworkAsync()
