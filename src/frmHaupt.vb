@@ -467,8 +467,10 @@ Public Class frmHaupt
     End Sub
 
     Private Sub NotifyIcon1_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
-        Me.Show()
+        ' The state is restored before Show: under Mono, showing a window that is still minimized
+        ' can leave it hidden.
         Me.WindowState = FormWindowState.Normal
+        Me.Show()
         Me.ShowInTaskbar = True
         NotifyIcon1.Visible = False
     End Sub
@@ -477,8 +479,10 @@ Public Class frmHaupt
         Application.Exit()
     End Sub
     Private Sub ÖffnenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ÖffnenToolStripMenuItem.Click
-        Me.Show()
+        ' The state is restored before Show: under Mono, showing a window that is still minimized
+        ' can leave it hidden.
         Me.WindowState = FormWindowState.Normal
+        Me.Show()
         Me.ShowInTaskbar = True
         NotifyIcon1.Visible = False
     End Sub

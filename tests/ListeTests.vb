@@ -187,25 +187,46 @@ Public Class ListeTests
     Public Sub Tray_MinimierenVersteckt_OeffnenZeigt_BeendenSchliesst()
         Dim form = StarteGeladen(A)
         form.WindowState = FormWindowState.Minimized
-        Warte(Function() Not form.Visible)
-        Assert.True(form.NotifyIcon1.Visible)
+        Warte(Function() form.NotifyIcon1.Visible)
+        Assert.False(form.Visible)
         form.ÖffnenToolStripMenuItem.PerformClick()
         Assert.True(form.Visible)
         Assert.Equal(FormWindowState.Normal, form.WindowState)
         Assert.False(form.NotifyIcon1.Visible)
 
         form.WindowState = FormWindowState.Minimized
-        Warte(Function() Not form.Visible)
+        Warte(Function() form.NotifyIcon1.Visible)
         Rufe(form, "NotifyIcon1_MouseDoubleClick", form.NotifyIcon1, New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
         Assert.True(form.Visible)
         Assert.False(form.NotifyIcon1.Visible)
 
+        Schliesse(form)
+        Beendet(Sub(f) f.BeendenToolStripMenuItem.PerformClick())
+        Beendet(Sub(f) f.mnuBeenden.PerformClick())
+    End Sub
+
+    ''' <summary>
+    ''' Runs a form as the main form, as the program does, and clicks the item from inside its loop. The
+    ''' program has ended when Application.Run returns before the watchdog closes the form.
+    ''' </summary>
+    Private Sub Beendet(klick As Action(Of frmHaupt))
+        Dim form = StarteGeladen(A)
         Zeitgeber(form).Stop()
-        form.BeendenToolStripMenuItem.PerformClick()
-        Warte(Function() form.IsDisposed)
-        Dim zweites = StarteGeladen(A)
-        Zeitgeber(zweites).Stop()
-        zweites.mnuBeenden.PerformClick()
-        Warte(Function() zweites.IsDisposed)
+        Dim abgelaufen = False
+        Dim klickUhr As New System.Windows.Forms.Timer With {.Interval = 100}
+        Dim wachhund As New System.Windows.Forms.Timer With {.Interval = 10000}
+        AddHandler klickUhr.Tick, Sub()
+                                      klickUhr.Stop()
+                                      klick(form)
+                                  End Sub
+        AddHandler wachhund.Tick, Sub()
+                                      abgelaufen = True
+                                      form.Close()
+                                  End Sub
+        klickUhr.Start()
+        wachhund.Start()
+        Application.Run(form)
+        wachhund.Stop()
+        Assert.False(abgelaufen)
     End Sub
 End Class
