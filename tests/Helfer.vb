@@ -15,6 +15,7 @@ Module Helfer
 
     Public Function Starte(ParamArray zeilen() As String) As frmHaupt
         If Not Dokumente.StartsWith(Path.GetTempPath()) Then Throw New InvalidOperationException("HOME muss ein temporärer Ordner sein")
+        If Not Net.Dns.GetHostAddresses(Net.Dns.GetHostName()).Any(Function(ip) ip.ToString() = "10.77.0.1") Then Throw New InvalidOperationException("nur im Testnetz (stubs/testnetz.sh)")
         File.Delete(ListenPfad)
         If zeilen.Length > 0 Then File.WriteAllLines(ListenPfad, zeilen)
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
