@@ -107,8 +107,9 @@ Public Class ListeTests
             For x = 0 To seite.Width - 1
                 dunkelste = Math.Min(dunkelste, CInt(seite.GetPixel(x, y).GetBrightness() * 255))
             Next
-            If dunkelste < 200 AndAlso Not imBand Then baender.Add(dunkelste)
-            If dunkelste < 200 AndAlso imBand Then baender(baender.Count - 1) = Math.Min(baender.Last(), dunkelste)
+            If dunkelste < 200 Then
+                If imBand Then baender(baender.Count - 1) = Math.Min(baender.Last(), dunkelste) Else baender.Add(dunkelste)
+            End If
             imBand = dunkelste < 200
         Next
         Return baender
