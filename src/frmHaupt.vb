@@ -253,13 +253,13 @@ Public Class frmHaupt
     End Sub
 
     ''' <summary>
-    ''' The file is written from the list box items, not from masterComputerListe, and is
+    ''' The file is written from masterComputerListe, so lines hidden by the search stay, and is
     ''' overwritten completely.
     ''' </summary>
     Private Sub SpeichereComputerListe()
         Try
             Dim zeilen As New List(Of String)
-            For Each item In lstComputers.Items
+            For Each item In masterComputerListe
                 zeilen.Add(item.ToString())
             Next
             File.WriteAllLines(dateiPfad, zeilen)
@@ -379,14 +379,15 @@ Public Class frmHaupt
             ' B,C,A,D, and dropping D on B gives A,D,B,C.
             lstComputers.Items.Insert(zielIndex, daten)
             Dim neueReihenfolge As New List(Of String)
-            ' The master list is rebuilt from the list box, so afterwards it holds exactly the
-            ' items that are visible.
-            masterComputerListe.Clear()
-            For Each item In lstComputers.Items
-                Dim text As String = item.ToString()
-                neueReihenfolge.Add(text)
-                masterComputerListe.Add(text)
-            Next
+            ' In the master list the line moves in front of the visible line now after it, or to
+            ' the end, so lines hidden by the search stay.
+            masterComputerListe.Remove(daten)
+            If zielIndex + 1 < lstComputers.Items.Count Then
+                masterComputerListe.Insert(masterComputerListe.IndexOf(lstComputers.Items(zielIndex + 1).ToString()), daten)
+            Else
+                masterComputerListe.Add(daten)
+            End If
+            neueReihenfolge.AddRange(masterComputerListe)
 
             File.WriteAllLines(dateiPfad, neueReihenfolge.ToArray())
             lstComputers.SelectedIndex = zielIndex

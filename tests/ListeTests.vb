@@ -34,15 +34,17 @@ Public Class ListeTests
 
     <Fact>
     Public Sub Loeschen_EntferntAuswahl_OhneAuswahlHinweis()
-        Dim form = StarteGeladen(A, B)
+        Dim form = StarteGeladen(A, B, C)
         form.lstComputers.SelectedIndex = -1
         Assert.Equal("Hinweis", Box(Sub() form.btnDeleteComputer.PerformClick()))
-        Assert.Equal({A, B}, Datei())
+        Assert.Equal({A, B, C}, Datei())
 
+        ' The line hidden by the search stays in the file.
+        form.txtSearch.Text = "aa:00"
         form.lstComputers.SelectedIndex = 1
         form.btnDeleteComputer.PerformClick()
         Assert.Equal({A}, Eintraege(form))
-        Assert.Equal({A}, Datei())
+        Assert.Equal({A, C}, Datei())
         Schliesse(form)
     End Sub
 
@@ -95,6 +97,15 @@ Public Class ListeTests
         Rufe(form, "lstComputers_DragDrop", form.lstComputers, New DragEventArgs(daten, 0, punkt.X, punkt.Y, DragDropEffects.Move, DragDropEffects.Move))
         Assert.Equal({B, C, A, D}, Eintraege(form))
         Assert.Equal({B, C, A, D}, Datei())
+
+        ' With the search showing C and D, dropping D on C keeps the hidden lines.
+        form.txtSearch.Text = "bb:00"
+        zeile = form.lstComputers.GetItemRectangle(0)
+        punkt = form.lstComputers.PointToScreen(New Point(zeile.X + 5, zeile.Y + zeile.Height \ 2))
+        daten = New DataObject(DataFormats.StringFormat, D)
+        Rufe(form, "lstComputers_DragDrop", form.lstComputers, New DragEventArgs(daten, 0, punkt.X, punkt.Y, DragDropEffects.Move, DragDropEffects.Move))
+        Assert.Equal({D, C}, Eintraege(form))
+        Assert.Equal({B, D, C, A}, Datei())
         Schliesse(form)
     End Sub
 
