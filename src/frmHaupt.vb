@@ -753,9 +753,8 @@ Public Class frmHaupt
 
             Dim pingAufgabe = ping.SendPingAsync(zielIp, 800).ContinueWith(
             Function(t As Task(Of Net.NetworkInformation.PingReply))
-                ' If a ping faults, t.Result throws. The awaited WhenAll then fails, and no reply
-                ' from this scan is processed.
-                Return Tuple.Create(t.Result, ping, ipZwischenspeicher)
+                ' A faulted ping gives no reply, so that host counts as silent.
+                Return Tuple.Create(If(t.IsFaulted, Nothing, t.Result), ping, ipZwischenspeicher)
             End Function)
             taskListe.Add(pingAufgabe)
         Next

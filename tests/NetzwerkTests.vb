@@ -27,9 +27,15 @@ Public Class NetzwerkTests
         Assert.Equal({Wecker}, Eintraege(form))
         Assert.Equal({Wecker}, Datei())
 
-        Box(Sub() form.btnNetzwerk.PerformClick(), DialogResult.Yes)
-        Assert.False(form.btnNetzwerk.Enabled)
-        Warte(Function() form.btnNetzwerk.Enabled, 90)
+        ' A host without a route makes its ping throw; the scan still ends and adds the rest.
+        Process.Start("ip", "route add unreachable 10.77.0.200/32").WaitForExit()
+        Try
+            Box(Sub() form.btnNetzwerk.PerformClick(), DialogResult.Yes)
+            Assert.False(form.btnNetzwerk.Enabled)
+            Warte(Function() form.btnNetzwerk.Enabled, 90)
+        Finally
+            Process.Start("ip", "route del unreachable 10.77.0.200/32").WaitForExit()
+        End Try
         Assert.Equal({Wecker, eigeneZeile}, Eintraege(form))
         Assert.Equal({Wecker, eigeneZeile}, Datei())
         Schliesse(form)
