@@ -72,27 +72,28 @@ Public Class frmHaupt
         End Try
 
         Try
-            Dim arpProzess As New Process()
-            arpProzess.StartInfo.FileName = "arp"
-            arpProzess.StartInfo.Arguments = "-a " & uebergebeneIpAdresse
-            arpProzess.StartInfo.UseShellExecute = False
-            arpProzess.StartInfo.RedirectStandardOutput = True
-            arpProzess.StartInfo.CreateNoWindow = True
+            Using arpProzess As New Process()
+                arpProzess.StartInfo.FileName = "arp"
+                arpProzess.StartInfo.Arguments = "-a " & uebergebeneIpAdresse
+                arpProzess.StartInfo.UseShellExecute = False
+                arpProzess.StartInfo.RedirectStandardOutput = True
+                arpProzess.StartInfo.CreateNoWindow = True
 
-            arpProzess.Start()
-            ' Standard output is read to the end before WaitForExit, so a full output pipe can't
-            ' block both sides.
-            Dim arpAusgabe As String = arpProzess.StandardOutput.ReadToEnd()
-            arpProzess.WaitForExit()
+                arpProzess.Start()
+                ' Standard output is read to the end before WaitForExit, so a full output pipe
+                ' can't block both sides.
+                Dim arpAusgabe As String = arpProzess.StandardOutput.ReadToEnd()
+                arpProzess.WaitForExit()
 
-            Dim macRegex As String = "([0-9a-fA-F]{2}[-:]){5}[0-9a-fA-F]{2}"
-            Dim regex As New Regex(macRegex)
-            Dim match As Match = regex.Match(arpAusgabe)
-            If match.Success Then
-                ' arp on Windows prints dashes. The address is normalized to the form used in the
-                ' list, e.g. 00-1a-2b-3c-4d-5e becomes 00:1A:2B:3C:4D:5E.
-                Return match.Value.ToUpper().Replace("-", ":")
-            End If
+                Dim macRegex As String = "([0-9a-fA-F]{2}[-:]){5}[0-9a-fA-F]{2}"
+                Dim regex As New Regex(macRegex)
+                Dim match As Match = regex.Match(arpAusgabe)
+                If match.Success Then
+                    ' arp on Windows prints dashes. The address is normalized to the form used in
+                    ' the list, e.g. 00-1a-2b-3c-4d-5e becomes 00:1A:2B:3C:4D:5E.
+                    Return match.Value.ToUpper().Replace("-", ":")
+                End If
+            End Using
         Catch
         End Try
         ' Both lookups failed. ScanNetworkAsync compares against this exact string.
@@ -151,13 +152,13 @@ Public Class frmHaupt
             For i = 0 To 15
                 Array.Copy(macBytes, 0, magicPacket, 6 + (i * 6), 6)
             Next
-            Dim udpClient As New UdpClient()
-            ' Without EnableBroadcast, sending to the broadcast address fails with a
-            ' SocketException.
-            udpClient.EnableBroadcast = True
-            Dim endpoint As New Net.IPEndPoint(Net.IPAddress.Broadcast, 9)
-            udpClient.Send(magicPacket, magicPacket.Length, endpoint)
-            udpClient.Close()
+            Using udpClient As New UdpClient()
+                ' Without EnableBroadcast, sending to the broadcast address fails with a
+                ' SocketException.
+                udpClient.EnableBroadcast = True
+                Dim endpoint As New Net.IPEndPoint(Net.IPAddress.Broadcast, 9)
+                udpClient.Send(magicPacket, magicPacket.Length, endpoint)
+            End Using
             lblStatusText.Text = $"Status: Signal gesendet. Warte auf {ziel}..."
             lblStatusText.ForeColor = Color.Blue
             ' This waits by name for up to 2 minutes, one ping every 3 seconds plus the ping
@@ -793,8 +794,8 @@ Public Class frmHaupt
                     Dim finalerEintrag As String = $"{echteMacAdresse} | {cleanName}"
 
                     Dim istSchonInListe As Boolean = False
-                    For Each item In lstComputers.Items
-                        If item.ToString().Contains(echteMacAdresse) Then
+                    For Each item In masterComputerListe
+                        If item.Split("|"c)(0).Trim() = echteMacAdresse Then
                             istSchonInListe = True
                             Exit For
                         End If
