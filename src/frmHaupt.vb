@@ -379,7 +379,6 @@ Public Class frmHaupt
             ' The target index is taken before removal. With A,B,C,D, dropping A on C gives
             ' B,C,A,D, and dropping D on B gives A,D,B,C.
             lstComputers.Items.Insert(zielIndex, daten)
-            Dim neueReihenfolge As New List(Of String)
             ' In the master list the line moves in front of the visible line now after it, or to
             ' the end, so lines hidden by the search stay.
             masterComputerListe.Remove(daten)
@@ -388,9 +387,8 @@ Public Class frmHaupt
             Else
                 masterComputerListe.Add(daten)
             End If
-            neueReihenfolge.AddRange(masterComputerListe)
 
-            File.WriteAllLines(dateiPfad, neueReihenfolge.ToArray())
+            File.WriteAllLines(dateiPfad, masterComputerListe)
             lstComputers.SelectedIndex = zielIndex
             AktualisiereAuswahlUndPing(lstComputers, EventArgs.Empty)
 
