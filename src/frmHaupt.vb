@@ -100,7 +100,7 @@ Public Class frmHaupt
         Return "00:00:00:00:00:00"
     End Function
 
-    Private Async Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Async Sub frmHaupt_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         LadeComputerListe()
         ' ItemHeight 22 overrides the designer value of 15.
         lstComputers.DrawMode = DrawMode.OwnerDrawFixed
@@ -457,7 +457,7 @@ Public Class frmHaupt
     ''' Minimizing hides the window to the tray. Double-clicking the tray icon or choosing Öffnen
     ''' restores it, and the timer keeps running.
     ''' </summary>
-    Private Sub Form1_Resize(sender As Object, e As EventArgs) Handles Me.Resize
+    Private Sub frmHaupt_Resize(sender As Object, e As EventArgs) Handles Me.Resize
         If Me.WindowState = FormWindowState.Minimized Then
             Me.ShowInTaskbar = False
             Me.Hide()
