@@ -49,14 +49,14 @@ Public Class frmHaupt
                 Dim b2 As Byte = Convert.ToByte(teile(1))
                 Dim b3 As Byte = Convert.ToByte(teile(2))
                 Dim b4 As Byte = Convert.ToByte(teile(3))
-                Dim lokaleIpAsInt32 As Int32 = BitConverter.ToInt32(New Byte() {b1, b2, b3, b4}, 0)
+                Dim ipAlsInt32 As Int32 = BitConverter.ToInt32(New Byte() {b1, b2, b3, b4}, 0)
                 Dim mac(5) As Byte
                 ' macLen goes in as the buffer size (6) and comes back as the number of bytes
                 ' SendARP wrote.
                 Dim macLen As Integer = mac.Length
                 ' A return of 0 means success. Any other code falls through to the arp fallback
                 ' below.
-                If SendARP(lokaleIpAsInt32, 0, mac, macLen) = 0 Then
+                If SendARP(ipAlsInt32, 0, mac, macLen) = 0 Then
                     Dim macListe As New List(Of String)
                     For k = 0 To 5
                         macListe.Add(mac(k).ToString("X2"))
@@ -174,9 +174,9 @@ Public Class frmHaupt
     ''' </summary>
     Private Async Sub AktualisiereAuswahlUndPing(sender As Object, e As EventArgs) Handles lstComputers.SelectedIndexChanged, lstComputers.Click
         If lstComputers.SelectedIndex >= 0 AndAlso lstComputers.SelectedItem IsNot Nothing Then
-            Dim geladeneZeile = lstComputers.SelectedItem.ToString()
-            If geladeneZeile.Contains("|") Then
-                Dim teile() As String = geladeneZeile.Split("|"c)
+            Dim ausgewaehlteZeile = lstComputers.SelectedItem.ToString()
+            If ausgewaehlteZeile.Contains("|") Then
+                Dim teile() As String = ausgewaehlteZeile.Split("|"c)
                 ' A line must hold exactly one bar in the form "MAC | Name". Any other line is
                 ' ignored here.
                 If teile.Length = 2 Then
@@ -433,10 +433,10 @@ Public Class frmHaupt
         If _dragInsertIndex = e.Index Then
             Using stift As New Pen(Color.FromArgb(255, 0, 86, 179), 2.0F)
                 Dim punkt As Point = lstComputers.PointToClient(Cursor.Position)
-                Dim num As Rectangle = lstComputers.GetItemRectangle(e.Index)
+                Dim zeilenRechteck As Rectangle = lstComputers.GetItemRectangle(e.Index)
                 ' The marker goes above the row when the cursor is in its upper half, otherwise
                 ' below it.
-                If punkt.Y < (num.Top + (num.Height / 2)) Then
+                If punkt.Y < (zeilenRechteck.Top + (zeilenRechteck.Height / 2)) Then
                     e.Graphics.DrawLine(stift, e.Bounds.Left, e.Bounds.Top, e.Bounds.Right, e.Bounds.Top)
                 Else
                     e.Graphics.DrawLine(stift, e.Bounds.Left, e.Bounds.Bottom, e.Bounds.Right, e.Bounds.Bottom)
@@ -623,8 +623,8 @@ Public Class frmHaupt
         txtMacAddress.Text = neuerText.ToString().ToUpper()
         ' The caret moves by the change in length. For example, typing "001" with the caret at 3
         ' gives "00:1" of length 4, so the caret goes to 4.
-        Dim factor As Integer = txtMacAddress.Text.Length - alteLaenge
-        Dim neueMarkerPosition As Integer = alteMarkerPosition + factor
+        Dim laengenDifferenz As Integer = txtMacAddress.Text.Length - alteLaenge
+        Dim neueMarkerPosition As Integer = alteMarkerPosition + laengenDifferenz
 
         If neueMarkerPosition >= 0 AndAlso neueMarkerPosition <= txtMacAddress.Text.Length Then
             txtMacAddress.SelectionStart = neueMarkerPosition
@@ -678,8 +678,8 @@ Public Class frmHaupt
     ''' </summary>
     Private Async Function PruefeOnlineStatusAsync(computerName As String, Optional fortlaufendPruefen As Boolean = False) As Task
         Dim antwortErhalten As Boolean = False
-        Dim timerStopp As New Stopwatch()
-        timerStopp.Start()
+        Dim stoppuhr As New Stopwatch()
+        stoppuhr.Start()
 
         Using ping As New Net.NetworkInformation.Ping()
             Do
@@ -710,7 +710,7 @@ Public Class frmHaupt
 
                 Dim zeitLimit As Integer = 120
                 If fortlaufendPruefen AndAlso Not antwortErhalten Then
-                    If timerStopp.ElapsedMilliseconds > 120000 Then
+                    If stoppuhr.ElapsedMilliseconds > 120000 Then
                         lblStatusText.Text = $"Status: {computerName} reagiert nicht (Timeout 2 Min.)"
                         lblStatusText.ForeColor = Color.Blue
                         Exit Do
@@ -718,7 +718,7 @@ Public Class frmHaupt
 
                         ' Convert.ToInt32 rounds the elapsed seconds. For example, after 45.4 s
                         ' this shows 75 s.
-                        Dim restZeit As Integer = zeitLimit - Convert.ToInt32(timerStopp.Elapsed.TotalSeconds)
+                        Dim restZeit As Integer = zeitLimit - Convert.ToInt32(stoppuhr.Elapsed.TotalSeconds)
                         lblStatusText.Text = $"Status: Warte auf {computerName}... ({restZeit}s)"
                         lblStatusText.ForeColor = Color.Blue
 
@@ -727,7 +727,7 @@ Public Class frmHaupt
                 End If
             Loop While fortlaufendPruefen AndAlso Not antwortErhalten
         End Using
-        timerStopp.Stop()
+        stoppuhr.Stop()
     End Function
 
 
@@ -875,27 +875,27 @@ Public Class frmHaupt
         lblStatusText.Text = "Status: Suche im Netzwerk läuft... Bitte warten..."
         lblStatusText.ForeColor = Color.Orange
 
-        Dim nurIps As New List(Of String)
+        Dim computerNamen As New List(Of String)
         For Each item In lstComputers.Items
             Dim text As String = item.ToString()
             If text.Contains("|") Then
-                nurIps.Add(text.Split("|"c)(1).Trim())
+                computerNamen.Add(text.Split("|"c)(1).Trim())
             End If
         Next
 
         Dim aufgabenListe As New List(Of Task(Of Tuple(Of PingReply, Ping, String)))
 
-        For Each ipZwischenspeicher In nurIps
+        For Each computerName In computerNamen
             Dim threadPing As New Ping()
             ' Only the ping runs on the thread pool. The dictionary and list box are touched after
             ' the await on the UI context.
             Dim aufgabe = Task.Run(Async Function()
                                        Dim antwort As PingReply = Nothing
                                        Try
-                                           antwort = Await threadPing.SendPingAsync(ipZwischenspeicher, 800)
+                                           antwort = Await threadPing.SendPingAsync(computerName, 800)
                                        Catch
                                        End Try
-                                       Return Tuple.Create(antwort, threadPing, ipZwischenspeicher)
+                                       Return Tuple.Create(antwort, threadPing, computerName)
                                    End Function)
             aufgabenListe.Add(aufgabe)
         Next
