@@ -61,7 +61,7 @@ Public Class frmHaupt
                     For k = 0 To 5
                         macListe.Add(mac(k).ToString("X2"))
                     Next
-                    Dim macStr As String = String.Join(":", macListe.ToArray())
+                    Dim macStr As String = String.Join(":", macListe)
                     ' An all-zero reply is treated as no answer, so the arp fallback still runs.
                     If macStr <> "00:00:00:00:00:00" Then
                         Return macStr
@@ -259,11 +259,7 @@ Public Class frmHaupt
     ''' </summary>
     Private Sub SpeichereComputerListe()
         Try
-            Dim zeilen As New List(Of String)
-            For Each item In masterComputerListe
-                zeilen.Add(item.ToString())
-            Next
-            File.WriteAllLines(dateiPfad, zeilen)
+            File.WriteAllLines(dateiPfad, masterComputerListe)
         Catch ex As Exception
             MessageBox.Show("Status: Fehler beim Speichern der Liste " & ex.Message, "Fehler", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
@@ -710,7 +706,7 @@ Public Class frmHaupt
 
                 Dim zeitLimit As Integer = 120
                 If fortlaufendPruefen AndAlso Not antwortErhalten Then
-                    If stoppuhr.ElapsedMilliseconds > 120000 Then
+                    If stoppuhr.ElapsedMilliseconds > zeitLimit * 1000 Then
                         lblStatusText.Text = $"Status: {computerName} reagiert nicht (Timeout 2 Min.)"
                         lblStatusText.ForeColor = Color.Blue
                         Exit Do
@@ -748,12 +744,10 @@ Public Class frmHaupt
             Dim zielIp As String = startSubnet & i
             Dim ping As New Net.NetworkInformation.Ping()
 
-            Dim ipZwischenspeicher As String = zielIp
-
             Dim pingAufgabe = ping.SendPingAsync(zielIp, 800).ContinueWith(
             Function(t As Task(Of Net.NetworkInformation.PingReply))
                 ' A faulted ping gives no reply, so that host counts as silent.
-                Return Tuple.Create(If(t.IsFaulted, Nothing, t.Result), ping, ipZwischenspeicher)
+                Return Tuple.Create(If(t.IsFaulted, Nothing, t.Result), ping, zielIp)
             End Function)
             taskListe.Add(pingAufgabe)
         Next
