@@ -88,22 +88,24 @@ Public Class ListeTests
         Schliesse(form)
     End Sub
 
+    ''' <summary>Drops the line on the middle of the visible row zielIndex, as the mouse would.</summary>
+    Private Sub LegeAb(form As frmHaupt, zeile As String, zielIndex As Integer)
+        Dim rechteck = form.lstComputers.GetItemRectangle(zielIndex)
+        Dim punkt = form.lstComputers.PointToScreen(New Point(rechteck.X + 5, rechteck.Y + rechteck.Height \ 2))
+        Dim daten As New DataObject(DataFormats.StringFormat, zeile)
+        Rufe(form, "lstComputers_DragDrop", form.lstComputers, New DragEventArgs(daten, 0, punkt.X, punkt.Y, DragDropEffects.Move, DragDropEffects.Move))
+    End Sub
+
     <Fact>
     Public Sub ZiehenUndAblegen_AAufC_ergibtBCAD()
         Dim form = StarteGeladen(A, B, C, D)
-        Dim zeile = form.lstComputers.GetItemRectangle(2)
-        Dim punkt = form.lstComputers.PointToScreen(New Point(zeile.X + 5, zeile.Y + zeile.Height \ 2))
-        Dim daten As New DataObject(DataFormats.StringFormat, A)
-        Rufe(form, "lstComputers_DragDrop", form.lstComputers, New DragEventArgs(daten, 0, punkt.X, punkt.Y, DragDropEffects.Move, DragDropEffects.Move))
+        LegeAb(form, A, 2)
         Assert.Equal({B, C, A, D}, Eintraege(form))
         Assert.Equal({B, C, A, D}, Datei())
 
         ' With the search showing C and D, dropping D on C keeps the hidden lines.
         form.txtSearch.Text = "bb:00"
-        zeile = form.lstComputers.GetItemRectangle(0)
-        punkt = form.lstComputers.PointToScreen(New Point(zeile.X + 5, zeile.Y + zeile.Height \ 2))
-        daten = New DataObject(DataFormats.StringFormat, D)
-        Rufe(form, "lstComputers_DragDrop", form.lstComputers, New DragEventArgs(daten, 0, punkt.X, punkt.Y, DragDropEffects.Move, DragDropEffects.Move))
+        LegeAb(form, D, 0)
         Assert.Equal({D, C}, Eintraege(form))
         Assert.Equal({B, D, C, A}, Datei())
         Schliesse(form)
